@@ -238,32 +238,14 @@ Public Class TdsServer
 
     ' An nvarchar parameter's value: TYPE_INFO (0xE7, max length, collation), then the value.
     Private Shared Function ReadNVarChar(ByVal payload() As Byte, ByRef intPos As Integer) As String
-        If payload(intPos) <> &HE7 Then
-            Throw New TdsError(8016, 16, "The SQL Server stand-in takes only nvarchar parameters.")
+        If payload(intPos) <> &HE7 OrElse BitConverter.ToUInt16(payload, intPos + 1) = &HFFFF Then
+            Throw New TdsError(8016, 16, "The SQL Server stand-in takes only nvarchar(n) parameters.")
         End If
-        Dim intMax As Integer = BitConverter.ToUInt16(payload, intPos + 1)
-        intPos += 8
-        If intMax <> &HFFFF Then
-            Dim intLength As Integer = BitConverter.ToUInt16(payload, intPos)
-            intPos += 2
-            If intLength = &HFFFF Then Return Nothing
-            intPos += intLength
-            Return Encoding.Unicode.GetString(payload, intPos - intLength, intLength)
-        End If
-        ' nvarchar(max): total length, then chunks up to a zero-length one.
-        If BitConverter.ToInt64(payload, intPos) = -1 Then
-            intPos += 8
-            Return Nothing
-        End If
-        intPos += 8
-        Dim text As New StringBuilder
-        Do
-            Dim intChunk As Integer = BitConverter.ToInt32(payload, intPos)
-            intPos += 4
-            If intChunk = 0 Then Return text.ToString()
-            text.Append(Encoding.Unicode.GetString(payload, intPos, intChunk))
-            intPos += intChunk
-        Loop
+        Dim intLength As Integer = BitConverter.ToUInt16(payload, intPos + 8)
+        intPos += 10
+        If intLength = &HFFFF Then Return Nothing
+        intPos += intLength
+        Return Encoding.Unicode.GetString(payload, intPos - intLength, intLength)
     End Function
 
     ' Writes a query's rows, or its error, and the DONE token of its kind.
