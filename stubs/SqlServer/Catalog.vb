@@ -60,25 +60,11 @@ Public Class Catalog
 
     ' The comma-separated parts between the table's parentheses.
     Private Shared Function TableParts(ByVal strScript As String, ByVal intStart As Integer) As List(Of String)
-        Dim parts As New List(Of String)
         Dim intDepth As Integer = 1
-        Dim intFrom As Integer = intStart
         For i As Integer = intStart To strScript.Length - 1
-            Select Case strScript(i)
-                Case "("c
-                    intDepth += 1
-                Case ")"c
-                    intDepth -= 1
-                    If intDepth = 0 Then
-                        parts.Add(strScript.Substring(intFrom, i - intFrom).Trim())
-                        Return parts
-                    End If
-                Case ","c
-                    If intDepth = 1 Then
-                        parts.Add(strScript.Substring(intFrom, i - intFrom).Trim())
-                        intFrom = i + 1
-                    End If
-            End Select
+            If strScript(i) = "("c Then intDepth += 1
+            If strScript(i) = ")"c Then intDepth -= 1
+            If intDepth = 0 Then Return SplitList(strScript.Substring(intStart, i - intStart))
         Next
         Throw New FormatException("CREATE TABLE has no closing parenthesis.")
     End Function
@@ -220,7 +206,7 @@ Public Class Catalog
         Return result
     End Function
 
-    ' The select list's items, split at the commas outside parentheses.
+    ' A list's items, split at the commas outside parentheses.
     Private Shared Function SplitList(ByVal strList As String) As List(Of String)
         Dim items As New List(Of String)
         Dim intDepth As Integer = 0
