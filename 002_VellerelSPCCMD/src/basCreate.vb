@@ -401,9 +401,9 @@ Module basCreate
 
                 ElseIf blnSelectO Then
                     If strDeliveryText.Length = 0 Then
-                        strDeliveryText = vbTab & " " & strWkPrefixCamma & Space(20 - strTypeDebeloper.Length) & vbTab & "OUTPUT"
+                        strDeliveryText = vbTab & " " & strWkPrefixCamma & Space(Math.Max(0, 20 - strTypeDebeloper.Length)) & vbTab & "OUTPUT"
                     Else
-                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkPrefixCamma & Space(20 - strTypeDebeloper.Length) & vbTab & "OUTPUT"
+                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkPrefixCamma & Space(Math.Max(0, 20 - strTypeDebeloper.Length)) & vbTab & "OUTPUT"
                     End If
 
                     If strSelect.Length = 0 Then

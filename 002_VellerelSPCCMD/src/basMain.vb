@@ -414,10 +414,9 @@ End Function
             ' Characters that Shift_JIS cannot encode are replaced in the output rather than
             ' raising an error.
             Dim sjisEnc As Encoding = Encoding.GetEncoding("Shift_JIS")
-            Dim sw As New System.IO.StreamWriter(strFileName, False, sjisEnc)
-            sw.Write(strSPCode)
-            sw.Close()
-            sw.Dispose()
+            Using sw As New System.IO.StreamWriter(strFileName, False, sjisEnc)
+                sw.Write(strSPCode)
+            End Using
             Console.WriteLine("SPCCMD: ファイル出力が完了しました。")
             Return False
         Catch ex As Exception

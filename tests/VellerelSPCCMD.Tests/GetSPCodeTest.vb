@@ -68,6 +68,11 @@ Public Class GetSPCodeTest
 
         AssertLines(strCode, "@intId int", ",@chrCode char(4) OUTPUT", ",@nvchrName nvarchar(40) OUTPUT", "AS")
         AssertLines(strCode, "SELECT", "@chrCode = Code", ",@nvchrName = Name", "FROM dbo.Sample", "WHERE", "Id = @intId", "END TRY")
+
+        ' A type longer than the 20 characters that the OUTPUT column is padded to.
+        Dim ds As DataSet = Columns(Col("Id", "int", Nothing, 10, 0, 1),
+                                    Col("Mail", "nvarchar", 256, Nothing, Nothing, 0, "CustomerMailAddressType"))
+        AssertLines(Generate("SO", ds:=ds), "@intId int", ",@Mail CustomerMailAddressType OUTPUT", "AS")
     End Sub
 
     <Fact>
