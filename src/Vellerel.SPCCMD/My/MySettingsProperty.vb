@@ -1,6 +1,6 @@
 Namespace My
 
-    ' My.Settings: the settings class of Vellerel.SPCreate.My (001_VellerelSPCreateMy).
+    ' My.Settings: the settings class of Vellerel.SPCreate.My (src/Vellerel.SPCreate).
     <Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
      Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()> _
