@@ -54,13 +54,13 @@ Module basCreate
         Dim strSPCode As String = ""        'テンプレートファイル(select.sql, insert.sql, update.sql, delete.sql)のコード
         Dim strWkLine As String = ""        '一時使用用
         Dim strColumnText As String = ""    'カラム名
-        Dim strTypeDebeloper As String = "" '型
+        Dim strTypeText As String = ""      '型
         Dim strPrefix As String = ""        'プレフィックス
         Dim strParam As String = ""         'プレフィックス付カラム名
         Dim strDeliveryText As String = ""  '引数定義
         Dim strValuesText As String = ""    'VALUES内カラム定義
         Dim strValues As String = ""        'INSERT VALUES文カラム定義
-        Dim ColumnText As String = ""
+        Dim WkDatetimePrecisionText As String = ""
         Dim strSelect As String = ""          'SELECT文
         Dim strOutPut As String = ""          'OutPut文
         Dim strOutputValues As String = ""          'OutPut文 VALUES
@@ -76,16 +76,16 @@ Module basCreate
         Dim lngByte As Long = 0
         Dim intWkPrimaryKey As Int16      '一時使用用
         Dim strWkCamma As String = ""       '一時使用用
-        Dim strWkPrefixCamma As String = "" '一時使用用
+        Dim strWkParamDefinition As String = "" '一時使用用
         Dim i As Integer                    'カウンタ
         Dim WkColumnName As String = ""
         Dim WkDataType As String
-        Dim strAuthor As String = ""
+        Dim strIndent As String = ""
         Dim strUpdateTableText As String = ""
         Dim strFromText As String = ""
-        Dim WkUpdataText As String
-        Dim blnOut As String = ""
-        Dim WkColumnType As String
+        Dim WkMaxLengthText As String
+        Dim WkPrecisionText As String = ""
+        Dim WkScaleText As String
         Dim WkTable() As String
         Dim WkTableText() As String
         Dim strAliasText As String
@@ -160,7 +160,7 @@ Module basCreate
             ElseIf blnMerge Then
                 strSPCode = My.Settings.TemplateMerge2008
             End If
-            strAuthor = vbTab
+            strIndent = vbTab
         ElseIf bln2005 Then
             If blnSelect Then
                 strSPCode = My.Settings.TemplateSelect2005
@@ -173,7 +173,7 @@ Module basCreate
             ElseIf blnDelete Then
                 strSPCode = My.Settings.TemplateDelete2005
             End If
-            strAuthor = vbTab
+            strIndent = vbTab
         Else
             If blnSelect Then
                 strSPCode = My.Settings.TemplateSelect2000
@@ -215,22 +215,22 @@ Module basCreate
                 lngByteDG = enc.GetByteCount(WkColumnName)
                 WkDataType = CStr(.Item("DATA_TYPE"))
                 If IsDBNull(.Item("CHARACTER_MAXIMUM_LENGTH")) Then
-                    WkUpdataText = ""
+                    WkMaxLengthText = ""
                 Else
                     Dim WkMaxLength As Integer = CInt(.Item("CHARACTER_MAXIMUM_LENGTH"))
-                    WkUpdataText = WkMaxLength.ToString
+                    WkMaxLengthText = WkMaxLength.ToString
                 End If
                 If IsDBNull(.Item("NUMERIC_PRECISION")) Then
-                    blnOut = ""
+                    WkPrecisionText = ""
                 Else
                     Dim WkPrecision As Int16 = CShort(.Item("NUMERIC_PRECISION"))
-                    blnOut = WkPrecision.ToString
+                    WkPrecisionText = WkPrecision.ToString
                 End If
                 If IsDBNull(.Item("NUMERIC_SCALE")) Then
-                    WkColumnType = ""
+                    WkScaleText = ""
                 Else
                     Dim WkColumnLength As Int16 = CShort(.Item("NUMERIC_SCALE"))
-                    WkColumnType = WkColumnLength.ToString
+                    WkScaleText = WkColumnLength.ToString
                 End If
                 intWkPrimaryKey = CShort(.Item("PRIMARY_KEY"))
                 If IsDBNull(.Item("DOMAIN_NAME")) Then
@@ -240,18 +240,18 @@ Module basCreate
                 End If
 
                 If IsDBNull(.Item("DATETIME_PRECISION")) Then
-                    ColumnText = ""
+                    WkDatetimePrecisionText = ""
                 Else
                     Dim DateLength As Int16 = CShort(.Item("DATETIME_PRECISION"))
-                    ColumnText = DateLength.ToString
+                    WkDatetimePrecisionText = DateLength.ToString
                 End If
 
                 If blnType AndAlso strWkLine.Length <> 0 Then
                     WkDataType = strWkLine
-                    WkUpdataText = ""
-                    blnOut = ""
-                    ColumnText = ""
-                    WkColumnType = ""
+                    WkMaxLengthText = ""
+                    WkPrecisionText = ""
+                    WkDatetimePrecisionText = ""
+                    WkScaleText = ""
                 End If
                 If blnPrifix Then
                     strPrefix = GetPrefix(WkDataType)
@@ -260,45 +260,45 @@ Module basCreate
                 End If
                 Select Case WkDataType
                     Case "char"
-                        strTypeDebeloper = WkDataType & "(" & WkUpdataText & ")"
+                        strTypeText = WkDataType & "(" & WkMaxLengthText & ")"
                     Case "varchar"
-                        If WkUpdataText = "-1" Then
-                            strTypeDebeloper = WkDataType & "(MAX)"
+                        If WkMaxLengthText = "-1" Then
+                            strTypeText = WkDataType & "(MAX)"
                         Else
-                            strTypeDebeloper = WkDataType & "(" & WkUpdataText & ")"
+                            strTypeText = WkDataType & "(" & WkMaxLengthText & ")"
                         End If
                     Case "nchar"
-                        strTypeDebeloper = WkDataType & "(" & WkUpdataText & ")"
+                        strTypeText = WkDataType & "(" & WkMaxLengthText & ")"
                     Case "nvarchar"
-                        If WkUpdataText = "-1" Then
-                            strTypeDebeloper = WkDataType & "(MAX)"
+                        If WkMaxLengthText = "-1" Then
+                            strTypeText = WkDataType & "(MAX)"
                         Else
-                            strTypeDebeloper = WkDataType & "(" & WkUpdataText & ")"
+                            strTypeText = WkDataType & "(" & WkMaxLengthText & ")"
                         End If
                     Case "numeric"
-                        strTypeDebeloper = WkDataType & "(" & blnOut & "," & WkColumnType & ")"
+                        strTypeText = WkDataType & "(" & WkPrecisionText & "," & WkScaleText & ")"
                     Case "decimal"
-                        strTypeDebeloper = WkDataType & "(" & blnOut & "," & WkColumnType & ")"
+                        strTypeText = WkDataType & "(" & WkPrecisionText & "," & WkScaleText & ")"
                     Case "binary"
-                        strTypeDebeloper = WkDataType & "(" & WkUpdataText & ")"
+                        strTypeText = WkDataType & "(" & WkMaxLengthText & ")"
                     Case "varbinary"
-                        If WkUpdataText = "-1" Then
-                            strTypeDebeloper = WkDataType & "(MAX)"
+                        If WkMaxLengthText = "-1" Then
+                            strTypeText = WkDataType & "(MAX)"
                         Else
-                            strTypeDebeloper = WkDataType & "(" & WkUpdataText & ")"
+                            strTypeText = WkDataType & "(" & WkMaxLengthText & ")"
                         End If
                     Case "time"
-                        strTypeDebeloper = WkDataType & "(" & ColumnText & ")"
+                        strTypeText = WkDataType & "(" & WkDatetimePrecisionText & ")"
                     Case "datetime2"
-                        strTypeDebeloper = WkDataType & "(" & ColumnText & ")"
+                        strTypeText = WkDataType & "(" & WkDatetimePrecisionText & ")"
                     Case "datetimeoffset"
-                        strTypeDebeloper = WkDataType & "(" & ColumnText & ")"
+                        strTypeText = WkDataType & "(" & WkDatetimePrecisionText & ")"
                     Case Else
-                        strTypeDebeloper = WkDataType
+                        strTypeText = WkDataType
                 End Select
 
                 strParam = "@" & strPrefix & WkColumnName
-                strWkPrefixCamma = strParam & Space(CInt(lngByteCd + 5L - lngByteDG - strPrefix.Length)) & vbTab & strTypeDebeloper
+                strWkParamDefinition = strParam & Space(CInt(lngByteCd + 5L - lngByteDG - strPrefix.Length)) & vbTab & strTypeText
 
                 If strColumnText.Length = 0 Then
                     strColumnText = vbTab & vbTab & vbTab & "(" & vbCrLf & vbTab & vbTab & vbTab & " " & WkColumnName
@@ -336,9 +336,9 @@ Module basCreate
                     If blnUdtTable Then
                         If Not blnDelete OrElse (blnDelete AndAlso intWkPrimaryKey = 1) Then
                             If strUdtValues.Length = 0 Then
-                                strUdtValues = "	 " & WkColumnName & Space(CInt(lngByteCd - lngByteDG)) & vbTab & strTypeDebeloper
+                                strUdtValues = "	 " & WkColumnName & Space(CInt(lngByteCd - lngByteDG)) & vbTab & strTypeText
                             Else
-                                strUdtValues = strUdtValues & vbCrLf & vbTab & "," & WkColumnName & Space(CInt(lngByteCd - lngByteDG)) & vbTab & strTypeDebeloper
+                                strUdtValues = strUdtValues & vbCrLf & vbTab & "," & WkColumnName & Space(CInt(lngByteCd - lngByteDG)) & vbTab & strTypeText
                             End If
 
                         End If
@@ -348,7 +348,7 @@ Module basCreate
 
                 If blnSelect Then
                     If strSelect.Length = 0 Then
-                        strSelect = strAuthor & vbTab & "SELECT" & vbCrLf & vbTab & vbTab & vbTab & " " & strAliasColumnText & WkColumnName
+                        strSelect = strIndent & vbTab & "SELECT" & vbCrLf & vbTab & vbTab & vbTab & " " & strAliasColumnText & WkColumnName
                     Else
                         strSelect = strSelect & vbCrLf & vbTab & vbTab & vbTab & "," & strAliasColumnText & WkColumnName
                     End If
@@ -356,9 +356,9 @@ Module basCreate
 
                 If intWkPrimaryKey = 1 Then
                     If strDeliveryText.Length = 0 Then
-                        strDeliveryText = vbTab & " " & strWkPrefixCamma
+                        strDeliveryText = vbTab & " " & strWkParamDefinition
                     Else
-                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkPrefixCamma
+                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkParamDefinition
                     End If
 
                     If strWhere.Length = 0 Then
@@ -382,9 +382,9 @@ Module basCreate
 
                 ElseIf blnSelect Then
                     If strDeliveryText.Length = 0 Then
-                        strDeliveryText = vbTab & " " & strWkPrefixCamma
+                        strDeliveryText = vbTab & " " & strWkParamDefinition
                     Else
-                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkPrefixCamma
+                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkParamDefinition
                     End If
 
                     If strWhere.Length = 0 Then
@@ -401,13 +401,13 @@ Module basCreate
 
                 ElseIf blnSelectO Then
                     If strDeliveryText.Length = 0 Then
-                        strDeliveryText = vbTab & " " & strWkPrefixCamma & Space(Math.Max(0, 20 - strTypeDebeloper.Length)) & vbTab & "OUTPUT"
+                        strDeliveryText = vbTab & " " & strWkParamDefinition & Space(Math.Max(0, 20 - strTypeText.Length)) & vbTab & "OUTPUT"
                     Else
-                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkPrefixCamma & Space(Math.Max(0, 20 - strTypeDebeloper.Length)) & vbTab & "OUTPUT"
+                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkParamDefinition & Space(Math.Max(0, 20 - strTypeText.Length)) & vbTab & "OUTPUT"
                     End If
 
                     If strSelect.Length = 0 Then
-                        strSelect = strAuthor & vbTab & "SELECT" & vbCrLf & vbTab & vbTab & vbTab & " " & strParam & Space(CInt(lngByteCd + 5L - lngByteDG - strPrefix.Length)) & vbTab & " = " & strAliasColumnText & WkColumnName
+                        strSelect = strIndent & vbTab & "SELECT" & vbCrLf & vbTab & vbTab & vbTab & " " & strParam & Space(CInt(lngByteCd + 5L - lngByteDG - strPrefix.Length)) & vbTab & " = " & strAliasColumnText & WkColumnName
 
                     Else
                         strSelect = strSelect & vbCrLf & vbTab & vbTab & vbTab & "," & strParam & Space(CInt(lngByteCd + 5L - lngByteDG - strPrefix.Length)) & vbTab & " = " & strAliasColumnText & WkColumnName
@@ -415,15 +415,15 @@ Module basCreate
 
                 ElseIf blnInsert Then
                     If strDeliveryText.Length = 0 Then
-                        strDeliveryText = vbTab & " " & strWkPrefixCamma
+                        strDeliveryText = vbTab & " " & strWkParamDefinition
                     Else
-                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkPrefixCamma
+                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkParamDefinition
                     End If
                 ElseIf blnUpdate Then
                     If strDeliveryText.Length = 0 Then
-                        strDeliveryText = vbTab & " " & strWkPrefixCamma
+                        strDeliveryText = vbTab & " " & strWkParamDefinition
                     Else
-                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkPrefixCamma
+                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkParamDefinition
                     End If
                     If blnUdtTable Then
                         strSet = "var." & WkColumnName
@@ -432,7 +432,7 @@ Module basCreate
                     End If
 
                     If strSelect.Length = 0 Then
-                        strSelect = strAuthor & vbTab & "UPDATE " & strTableText & vbCrLf & _
+                        strSelect = strIndent & vbTab & "UPDATE " & strTableText & vbCrLf & _
                                     vbTab & vbTab & "SET" & vbCrLf & _
                                     vbTab & vbTab & vbTab & " " & _
                                     WkColumnName & _
@@ -446,9 +446,9 @@ Module basCreate
                 ElseIf blnMerge Then
 
                     If strDeliveryText.Length = 0 Then
-                        strDeliveryText = vbTab & " " & strWkPrefixCamma
+                        strDeliveryText = vbTab & " " & strWkParamDefinition
                     Else
-                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkPrefixCamma
+                        strDeliveryText = strDeliveryText & vbCrLf & vbTab & "," & strWkParamDefinition
                     End If
 
                     If strUpdate.Length = 0 Then
@@ -480,11 +480,11 @@ Module basCreate
             strSelect = strSelect & vbCrLf & vbTab & vbTab & "FROM " & strUpdateTableText & vbCrLf & strWhere
         ElseIf blnInsert Then
             If blnUdtTable Then
-                strSelect = strAuthor & vbTab & "INSERT INTO " & strTableText & vbCrLf & _
+                strSelect = strIndent & vbTab & "INSERT INTO " & strTableText & vbCrLf & _
                 strColumnText & ")" & vbCrLf & _
                 strOutputValues2
             Else
-                strSelect = strAuthor & vbTab & "INSERT INTO " & strTableText & vbCrLf & _
+                strSelect = strIndent & vbTab & "INSERT INTO " & strTableText & vbCrLf & _
                                      strColumnText & ")" & vbCrLf & _
                                      strValues & ")"
             End If
@@ -504,21 +504,21 @@ Module basCreate
             End If
         ElseIf blnDelete Then
             If blnUdtTable Then
-                strSelect = strAuthor & vbTab & "DELETE " & strTableText & vbCrLf & _
+                strSelect = strIndent & vbTab & "DELETE " & strTableText & vbCrLf & _
                             strUdtMerge
             Else
                 If blnTable Then
 
                     If WkTableText(1) = strAlias Then
-                        strSelect = strAuthor & vbTab & "DELETE FROM " & strTableText & vbCrLf & _
+                        strSelect = strIndent & vbTab & "DELETE FROM " & strTableText & vbCrLf & _
                         strWhere
                     Else
-                        strSelect = strAuthor & vbTab & "DELETE " & strTableText & vbCrLf & _
+                        strSelect = strIndent & vbTab & "DELETE " & strTableText & vbCrLf & _
                         vbTab & vbTab & "FROM " & strUpdateTableText & vbCrLf & _
                         strWhere
                     End If
                 Else
-                        strSelect = strAuthor & vbTab & "DELETE FROM " & strUpdateTableText & vbCrLf & _
+                        strSelect = strIndent & vbTab & "DELETE FROM " & strUpdateTableText & vbCrLf & _
                                     strWhere
                 End If
             End If
