@@ -58,42 +58,31 @@ Module basCreate
         Dim strPrefix As String = ""        'プレフィックス
         Dim strParam As String = ""         'プレフィックス付カラム名
         Dim strDeliveryText As String = ""  '引数定義
-        Dim strValuesText As String = ""    'VALUES内カラム定義
         Dim strValues As String = ""        'INSERT VALUES文カラム定義
         Dim WkDatetimePrecisionText As String = ""
         Dim strSelect As String = ""          'SELECT文
-        Dim strOutPut As String = ""          'OutPut文
         Dim strOutputValues As String = ""          'OutPut文 VALUES
         Dim strOutputValues2 As String = ""          'OutPut文 VALUES
         Dim strUdtValues As String = ""          'ユーザー定義型 VALUES文
         Dim strUdtMerge As String = ""          'MERGE VALUES
-        Dim strUdtTableVariable As String = ""          'TableVariable
         Dim strWhere As String = ""           'WHERE句
         Dim strOn As String = ""              'ON句
         Dim strUpdate As String = ""          'UPDATE句
         Dim lngByteDG As Long = 0           '最左端寄せ用(データグリッド上)
         Dim lngByteCd As Long = 0           '最左端寄せ用(カラムコード上)
-        Dim lngByte As Long = 0
         Dim intWkPrimaryKey As Int16      '一時使用用
-        Dim strWkCamma As String = ""       '一時使用用
         Dim strWkParamDefinition As String = "" '一時使用用
         Dim i As Integer                    'カウンタ
         Dim WkColumnName As String = ""
         Dim WkDataType As String
         Dim strIndent As String = ""
         Dim strUpdateTableText As String = ""
-        Dim strFromText As String = ""
         Dim WkMaxLengthText As String
         Dim WkPrecisionText As String = ""
         Dim WkScaleText As String
-        Dim WkTable() As String
         Dim WkTableText() As String
-        Dim strAliasText As String
-        Dim strUserType As String
         Dim strAliasColumnText As String = ""
-        Dim strTable As String = ""
         Dim strSet As String = ""
-        WkTable = Split(strSPText, ".")
         WkTableText = Split(strTableText, ".")
 
         If blnTable Then
@@ -121,7 +110,6 @@ Module basCreate
             strUpdateTableText = strTableText
 
         End If
-        strAliasText = strAlias
 
         '最左端寄せ用(データグリッド上)
         For i = 0 To ds.Tables(0).Rows.Count - 1
@@ -217,20 +205,17 @@ Module basCreate
                 If IsDBNull(.Item("CHARACTER_MAXIMUM_LENGTH")) Then
                     WkMaxLengthText = ""
                 Else
-                    Dim WkMaxLength As Integer = CInt(.Item("CHARACTER_MAXIMUM_LENGTH"))
-                    WkMaxLengthText = WkMaxLength.ToString
+                    WkMaxLengthText = CInt(.Item("CHARACTER_MAXIMUM_LENGTH")).ToString
                 End If
                 If IsDBNull(.Item("NUMERIC_PRECISION")) Then
                     WkPrecisionText = ""
                 Else
-                    Dim WkPrecision As Int16 = CShort(.Item("NUMERIC_PRECISION"))
-                    WkPrecisionText = WkPrecision.ToString
+                    WkPrecisionText = CShort(.Item("NUMERIC_PRECISION")).ToString
                 End If
                 If IsDBNull(.Item("NUMERIC_SCALE")) Then
                     WkScaleText = ""
                 Else
-                    Dim WkColumnLength As Int16 = CShort(.Item("NUMERIC_SCALE"))
-                    WkScaleText = WkColumnLength.ToString
+                    WkScaleText = CShort(.Item("NUMERIC_SCALE")).ToString
                 End If
                 intWkPrimaryKey = CShort(.Item("PRIMARY_KEY"))
                 If IsDBNull(.Item("DOMAIN_NAME")) Then
@@ -242,8 +227,7 @@ Module basCreate
                 If IsDBNull(.Item("DATETIME_PRECISION")) Then
                     WkDatetimePrecisionText = ""
                 Else
-                    Dim DateLength As Int16 = CShort(.Item("DATETIME_PRECISION"))
-                    WkDatetimePrecisionText = DateLength.ToString
+                    WkDatetimePrecisionText = CShort(.Item("DATETIME_PRECISION")).ToString
                 End If
 
                 If blnType AndAlso strWkLine.Length <> 0 Then
@@ -524,9 +508,8 @@ Module basCreate
             End If
         Else
             If blnMerge Then
-                strOutPut = "		MERGE INTO " & strUpdateTableText & vbCrLf
-
-                strSelect = strOutPut & "		USING" & vbCrLf & _
+                strSelect = "		MERGE INTO " & strUpdateTableText & vbCrLf & _
+                            "		USING" & vbCrLf & _
                             "		(" & vbCrLf & _
                             strOutputValues2 & vbCrLf & _
                             "		) AS var" & vbCrLf & _
