@@ -8,7 +8,7 @@ Module basMain
 Public Function Main(ByVal CmdArgs() As String) As Integer
 
     ' Set by any failed argument or check. Once set, no code is generated and Main returns 1.
-    Dim blnHelp As Boolean = False
+    Dim blnError As Boolean = False
 
     'コマンドライン引数
     '-U ユーザーID (省略可。指定された場合はユーザーID変数を上書きする。)
@@ -136,11 +136,11 @@ Public Function Main(ByVal CmdArgs() As String) As Integer
                             strSK = CmdArgs(IntI)
                         Case Else
                             Console.WriteLine("SPCCMD: 引数 " & CmdArgs(IntI) & " はありません。ヘルプを表示するには「-?」と入力してください。")
-                            blnHelp = True
+                            blnError = True
                     End Select
                 Else
                     Console.WriteLine("SPCCMD: 引数 " & CmdArgs(IntI) & " はありません。ヘルプを表示するには「-?」と入力してください。")
-                    blnHelp = True
+                    blnError = True
                 End If
         End Select
     Next
@@ -161,30 +161,30 @@ Public Function Main(ByVal CmdArgs() As String) As Integer
         Console.WriteLine("  [-Y ユーザー定義テーブル型名]")
         Console.WriteLine("  [-K ＳＱＬ種類(S:SELECT,SO:SELECT OUTPUT,I:INSERT,U:UPDATE,D:DELETE,M:MERGE)]")
         Console.WriteLine("  [-? コマンドラインオプション表示]")
-    ElseIf Not (blnHelp) Then
+    ElseIf Not (blnError) Then
 
         'ライセンスチェック
         If Not (IsLicenseKey(My.Settings.LicenseCount, My.Settings.LicenseKey)) Then
             Console.WriteLine("SPCCMD: ライセンスがありません。実行を中止します。")
-            blnHelp = True
+            blnError = True
         Else
 
             ' The user ID is checked only when -U was given. A password may be empty.
             If blnUserIDFlag AndAlso strUserID.Length = 0 Then
                 Console.WriteLine("SPCCMD: ユーザーIDを指定してください。")
-                blnHelp = True
+                blnError = True
             End If
             If strServer.Length = 0 Then
                 Console.WriteLine("SPCCMD: サーバー名を指定してください。")
-                blnHelp = True
+                blnError = True
             End If
             If strDatabase.Length = 0 Then
                 Console.WriteLine("SPCCMD: データベース名を指定してください。")
-                blnHelp = True
+                blnError = True
             End If
             If strFilename.Length = 0 Then
                 Console.WriteLine("SPCCMD: 出力ファイルを指定してください。")
-                blnHelp = True
+                blnError = True
             End If
             ' Any other value, including an omitted -V, falls back to 2008. This lets the MERGE
             ' and -Y checks pass.
@@ -207,11 +207,11 @@ Public Function Main(ByVal CmdArgs() As String) As Integer
             ' "a" as the schema and "b" as the table.
             If InStr(1, strTable, ".") = 0 Then
                 Console.WriteLine("SPCCMD: テーブル名はschema_name.table_nameの形式で指定してください。")
-                blnHelp = True
+                blnError = True
             End If
             If InStr(1, strSP, ".") = 0 Then
                 Console.WriteLine("SPCCMD: ストアドプロシージャ名はschema_name.procedure_nameの形式で指定してください。")
-                blnHelp = True
+                blnError = True
             End If
             Select Case strSK
                 Case "S"
@@ -228,7 +228,7 @@ Public Function Main(ByVal CmdArgs() As String) As Integer
                     blnMerge = True
                 Case Else
                     Console.WriteLine("SPCCMD: ＳＱＬ種類はS,SO,I,U,D,Mの何れかを指定してください。")
-                    blnHelp = True
+                    blnError = True
             End Select
             If strUdtTable.Length = 0 Then
                 blnUdtTable = False
@@ -240,21 +240,21 @@ Public Function Main(ByVal CmdArgs() As String) As Integer
             If Not (bln2008) Then
                 If blnMerge Then
                     Console.WriteLine("SPCCMD: バージョンが2008以外の場合にＳＱＬ種類にM:MERGEは使用できません。")
-                    blnHelp = True
+                    blnError = True
                 End If
             End If
             If Not (bln2008) Then
                 If blnUdtTable Then
                     Console.WriteLine("SPCCMD: バージョンが2008以外の場合に-Y オプションは使用できません。")
-                    blnHelp = True
+                    blnError = True
                 End If
             End If
 
             ' The connection string below is still built when this check fails, but it is not used
-            ' because blnHelp is set.
+            ' because blnError is set.
             If blnCreFlag AndAlso (blnUserIDFlag OrElse blnPassFlag) Then
                 Console.WriteLine("SPCCMD: -E オプションと -U/-P オプションを併用することはできません。")
-                blnHelp = True
+                blnError = True
             End If
 
             '接続文字列の構築
@@ -272,9 +272,9 @@ Public Function Main(ByVal CmdArgs() As String) As Integer
             End If
 
             'パラメータは正しいか？
-            If Not (blnHelp) Then
+            If Not (blnError) Then
                 'コード生成＆保存処理
-                blnHelp = CodeCreate(strCN, strFilename, _
+                blnError = CodeCreate(strCN, strFilename, _
                 bln2008, bln2005, bln2000, strTable, blnTable, _
                 strAlias, strSP, blnSelect, blnSelectO, blnInsert, blnUpdate, blnDelete, blnMerge, _
                 blnUdtTable, strUdtTable)
@@ -284,8 +284,8 @@ Public Function Main(ByVal CmdArgs() As String) As Integer
     End If
 
     ' Exit code is 0 on success and 1 on any error. Showing help with -? also returns 0, because
-    ' it does not set blnHelp.
-    If Not (blnHelp) Then
+    ' it does not set blnError.
+    If Not (blnError) Then
         Return 0
     End If
     Return 1
