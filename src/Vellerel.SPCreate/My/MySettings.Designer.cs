@@ -29,16 +29,11 @@ namespace Vellerel.SPCreate.My {
         public static MySettings Default {
             get {
                 if ((addedHandler == false)) {
-                    object objectValue = global::System.Runtime.CompilerServices.RuntimeHelpers.GetObjectValue(addedHandlerLockObject);
-                    global::System.Threading.Monitor.Enter(objectValue);
-                    try {
+                    lock (addedHandlerLockObject) {
                         if ((addedHandler == false)) {
                             global::Vellerel.SPCreate.My.MyProject.Application.Shutdown += new global::Microsoft.VisualBasic.ApplicationServices.ShutdownEventHandler(MySettings.AutoSaveSettings);
                             addedHandler = true;
                         }
-                    }
-                    finally {
-                        global::System.Threading.Monitor.Exit(objectValue);
                     }
                 }
                 return defaultInstance;
